@@ -369,7 +369,7 @@ Public Class FormConfig
         Dim lastVersion = GameConf.GetConfig("VERSION")
 
         ' Replaces the whole configuration with the embedded defaults, dropping empty lines.
-        GameConf.configtext = My.Resources.config.Split(vbCrLf, StringSplitOptions.RemoveEmptyEntries)
+        GameConf.configtext = My.Resources.config.Split(vbCrLf.ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
         GameConf.ChangeConfig("VERSION", lastVersion)
         GameConf.SaveConfig()
 

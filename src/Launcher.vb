@@ -147,7 +147,7 @@ Public Module Launcher
     Public Class LauncherUtils
         Public LauncherInfo As LauncherInformation
         Public PatcherInfo As Patcher
-        Public Dominio As String = "http://www.gameserver.example"
+        Public Dominio As String = My.Settings.Dominio
         Public Exception = Nothing
         Public JsonBruto As String = ""
         ''' <summary>
@@ -189,6 +189,30 @@ Public Module Launcher
             End Using
             Return texto
         End Function
+
+        ''' <summary>
+        ''' Applies, in list order, each patch of PatcherInfo whose versao is greater than the
+        ''' [VERSION] of GameConf: the zip is downloaded into the game folder, extracted over it and
+        ''' deleted, and [VERSION] is saved. A game file in use makes the extraction throw an
+        ''' IOException, which is let through.
+        ''' </summary>
+        Public Sub AtualizarJogo()
+            For Each patch As PatchList In PatcherInfo.Versoes
+                If CInt(patch.versao) > CInt(GameConf.GetConfig("VERSION")) Then
+                    Dim arquivoZip As String = GameFolder & "\" & patch.arquivo
+                    Using cliente As New WebClient()
+                        cliente.Proxy = Nothing
+                        cliente.DownloadFile(Dominio & "/launcher/" & patch.arquivo, arquivoZip)
+                    End Using
+                    Using zip As ZipFile = ZipFile.Read(arquivoZip)
+                        zip.ExtractAll(GameFolder, ExtractExistingFileAction.OverwriteSilently)
+                    End Using
+                    File.Delete(arquivoZip)
+                    GameConf.ChangeConfig("VERSION", patch.versao)
+                    GameConf.SaveConfig()
+                End If
+            Next
+        End Sub
 
     End Class
 
