@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 Imports Xunit
 
 Public Class ConfigMusicTests

@@ -15,6 +15,8 @@ Public Class LauncherUtilsTests
     Private ReadOnly pasta As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly porta As Integer = PortaLivre()
     Private servidor As ServidorJogo
+    ' A pasta www do substituto, copiada para a saída dos testes.
+    Private Shared ReadOnly www As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "www")
 
     Public Sub New()
         Directory.CreateDirectory(pasta)
@@ -30,8 +32,8 @@ Public Class LauncherUtilsTests
         ouvinte.Stop()
     End Function
 
-    Private Sub Servir(www As String)
-        servidor = New ServidorJogo(porta, www)
+    Private Sub Servir(pastaServida As String)
+        servidor = New ServidorJogo(porta, pastaServida)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -40,7 +42,7 @@ Public Class LauncherUtilsTests
 
     <Fact>
     Public Sub Le_as_informacoes_do_servidor()
-        Servir(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "www"))
+        Servir(www)
         Dim utils As New LauncherUtils()
 
         Assert.Null(utils.Exception)
@@ -73,7 +75,7 @@ Public Class LauncherUtilsTests
 
     <Fact>
     Public Sub Atualiza_o_jogo_com_os_patches_novos()
-        Servir(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "www"))
+        Servir(www)
         Dim utils As New LauncherUtils()
 
         utils.AtualizarJogo()
@@ -86,7 +88,7 @@ Public Class LauncherUtilsTests
 
     <Fact>
     Public Sub Nao_aplica_patch_de_versao_ja_instalada()
-        Servir(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "www"))
+        Servir(www)
         GameConf.ChangeConfig("VERSION", "2")
         Dim utils As New LauncherUtils()
 
