@@ -33,8 +33,11 @@ Public Class FormConfig
     End Sub
 
     Private Sub SoundPlay(sender As Object, e As RoutedEventArgs)
-        ' Stops any preview first, so a click never leaves two files open on the same player.
+        ' Stops any preview first, so a click never leaves two files open on the same player. The
+        ' music preview is then stopped too, and its button says so.
         audio.Close()
+        MusicIsPlaying = False
+        btnMusicPlay.Content = "Reproduzir"
 
         If ListViewMusic_WAV.SelectedIndex > -1 Then
             If (SoundIsPlaying = False) Then
@@ -63,6 +66,8 @@ Public Class FormConfig
 
     Private Sub MusicPlay(sender As Object, e As RoutedEventArgs)
         audio.Close()
+        SoundIsPlaying = False
+        btnSoundPlay.Content = "Reproduzir"
 
         If ListViewMusic.SelectedIndex > -1 Then
             If (MusicIsPlaying = False) Then
@@ -290,20 +295,20 @@ Public Class FormConfig
         Try
             ' The effects are switched by renaming the libraries to or from an underscore-prefixed
             ' name. The paths are relative to the current directory. The four renames run in
-            ' order, and the first one that throws ends the block, so later files keep their
-            ' names.
+            ' order, and a library that is missing is skipped. The first rename that throws ends
+            ' the block, so later files keep their names.
             If EFFECTS2_MAX.IsChecked Then
                 'ATIVA OS EFEITOS 3D
-                IO.File.Move("_d3dx9_43.dll", "d3dx9_43.dll")
-                IO.File.Move("_d3dg.dll", "d3dg.dll")
-                IO.File.Move("_d3d9.dll", "d3d9.dll")
-                IO.File.Move("_d3df.dll", "d3df.dll")
+                If IO.File.Exists("_d3dx9_43.dll") Then IO.File.Move("_d3dx9_43.dll", "d3dx9_43.dll")
+                If IO.File.Exists("_d3dg.dll") Then IO.File.Move("_d3dg.dll", "d3dg.dll")
+                If IO.File.Exists("_d3d9.dll") Then IO.File.Move("_d3d9.dll", "d3d9.dll")
+                If IO.File.Exists("_d3df.dll") Then IO.File.Move("_d3df.dll", "d3df.dll")
             Else
                 'DESATIVA EFEITOS 3D CASO NÃO ESTEJA ATIVADO
-                IO.File.Move("d3dx9_43.dll", "_d3dx9_43.dll")
-                IO.File.Move("d3dg.dll", "_d3dg.dll")
-                IO.File.Move("d3d9.dll", "_d3d9.dll")
-                IO.File.Move("d3df.dll", "_d3df.dll")
+                If IO.File.Exists("d3dx9_43.dll") Then IO.File.Move("d3dx9_43.dll", "_d3dx9_43.dll")
+                If IO.File.Exists("d3dg.dll") Then IO.File.Move("d3dg.dll", "_d3dg.dll")
+                If IO.File.Exists("d3d9.dll") Then IO.File.Move("d3d9.dll", "_d3d9.dll")
+                If IO.File.Exists("d3df.dll") Then IO.File.Move("d3df.dll", "_d3df.dll")
             End If
         Catch ex As Exception
 

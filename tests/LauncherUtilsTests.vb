@@ -59,6 +59,11 @@ Public Class LauncherUtilsTests
     End Sub
 
     <Fact>
+    Public Sub O_servidor_padrao_e_lido_por_tls()
+        Assert.StartsWith("https://", CStr(My.Settings.Properties("Dominio").DefaultValue))
+    End Sub
+
+    <Fact>
     Public Sub Guarda_o_erro_sem_servidor_e_sem_json()
         Dim semServidor As New LauncherUtils()
         Assert.NotEmpty(semServidor.Exception)

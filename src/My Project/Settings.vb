@@ -21,7 +21,7 @@ Namespace My
         ''' Endereço do servidor web do jogo, de onde o launcher baixa /launcher/parametros.php e
         ''' /launcher/updates2.php.
         ''' </summary>
-        <UserScopedSetting(), DefaultSettingValue("http://www.gameserver.example")>
+        <UserScopedSetting(), DefaultSettingValue("https://www.gameserver.example")>
         Public Property Dominio As String
             Get
                 Return CType(Me("Dominio"), String)

@@ -6,21 +6,21 @@ Substituto do servidor do jogo: dados de exemplo para o launcher.<BR>
    "isNew": "1",
    "name": "Nova temporada de batalhas começou",
    "data": "14/12/2026",
-   "link": "http://www.gameserver.example/noticias/3"
+   "link": "https://www.gameserver.example/noticias/3"
   },
   {
    "type": "Evento",
    "isNew": "0",
    "name": "Evento de fim de ano",
    "data": "10/12/2026",
-   "link": "http://www.gameserver.example/noticias/2"
+   "link": "https://www.gameserver.example/noticias/2"
   },
   {
    "type": "Manutenção",
    "isNew": "0",
    "name": "Manutenção programada",
    "data": "02/12/2026",
-   "link": "http://www.gameserver.example/noticias/1"
+   "link": "https://www.gameserver.example/noticias/1"
   }
  ],
  "UltimosKill": [
