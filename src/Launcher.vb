@@ -178,13 +178,13 @@ Public Module Launcher
             End Try
         End Sub
         Public Function DownloadText(url As String) As String
-            Dim request = CType(WebRequest.[Create](url), HttpWebRequest)
+            Dim request = CType(WebRequest.Create(url), HttpWebRequest)
             ' Setting Proxy to Nothing skips the system proxy lookup, so requests go direct.
             request.Proxy = Nothing
             Dim response = CType(request.GetResponse(), HttpWebResponse)
             Dim texto As String
             ' The body is always decoded as ISO-8859-1, whatever charset the server declares.
-            Using reader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.[GetEncoding]("iso-8859-1"))
+            Using reader = New StreamReader(response.GetResponseStream(), System.Text.Encoding.GetEncoding("iso-8859-1"))
                 texto = reader.ReadToEnd()
             End Using
             Return texto
