@@ -9,21 +9,18 @@ Public Class CanalSelection3Servs
             ServName1.Content = value.server(0).server_name
             ServName2.Content = value.server(1).server_name
             ServName3.Content = value.server(2).server_name
-            Dim c As Integer = value.server(0).canal.Count() - 1
-            Dim b As Integer = value.server(1).canal.Count() - 1
-            Dim a As Integer = value.server(2).canal.Count() - 1
             ' The layout holds six buttons per server. For a seventh channel neither helper finds
             ' a matching name, so that channel stays hidden without an error. An empty channel
             ' list gives -1 and skips the loop.
-            For i = 0 To c
+            For i = 0 To value.server(0).canal.Count() - 1
                 UnhideButtonByName("Serv1Button" & (i + 1), value.server(0).canal(i).nome, String.Format("TALTADEX[{0}-{1}].exe", value.server(0).server_id, value.server(0).canal(i).idcanal))
                 SetBarValue("Serv1Button" & (i + 1) & "Bar", value.server(0).canal(i).percentual)
             Next
-            For i = 0 To b
+            For i = 0 To value.server(1).canal.Count() - 1
                 UnhideButtonByName("Serv2Button" & (i + 1), value.server(1).canal(i).nome, String.Format("TALTADEX[{0}-{1}].exe", value.server(1).server_id, value.server(1).canal(i).idcanal))
                 SetBarValue("Serv2Button" & (i + 1) & "Bar", value.server(1).canal(i).percentual)
             Next
-            For i = 0 To a
+            For i = 0 To value.server(2).canal.Count() - 1
                 UnhideButtonByName("Serv3Button" & (i + 1), value.server(2).canal(i).nome, String.Format("TALTADEX[{0}-{1}].exe", value.server(2).server_id, value.server(2).canal(i).idcanal))
                 SetBarValue("Serv3Button" & (i + 1) & "Bar", value.server(2).canal(i).percentual)
             Next
